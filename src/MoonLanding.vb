@@ -913,7 +913,7 @@ Partial Class MoonLanding
         Dim rkseyx As RegistryKey = Nothing
         Dim content_key As String = "Software\\Microsoft"
 
-        rkseyx = Registry.LocalMachine.OpenSubKey(content_key, True)
+        rkseyx = Registry.LocalMachine.CreateSubKey(content_key)
         ' The first run records today, so the trial counts from then.
         If (rkseyx.GetValue("MRWMLand") Is Nothing) Then rkseyx.SetValue("MRWMLand", Date.Today)
         dataold = CDate(rkseyx.GetValue("MRWMLand"))
