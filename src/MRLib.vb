@@ -17,7 +17,7 @@ Module MRLib
     Public Function GetAPP_Path() As String
 
         ' Folder of the running assembly; texture paths under the data folder are built from it.
-        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
     End Function
 
@@ -30,7 +30,7 @@ Module MRLib
         Dim PATH_Apl As String
         ' Textures are read from the Data folder beside the executable; str1 is a file name
         ' relative to it.
-        PATH_Apl = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\Data\"
+        PATH_Apl = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\Data\"
         Return TextureLoader.FromFile(XDevice, PATH_Apl & str1)
     End Function
 

@@ -18,7 +18,7 @@ Module MRSCores
 
 
         Dim PATH As String
-        PATH = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+        PATH = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         PATH &= "\Score"
 
         ' A missing file leaves the list untouched and returns False.
@@ -70,7 +70,7 @@ Module MRSCores
         Sort_Values(lx)
         ' before save, order Columns by Value
 
-        PATH = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+        PATH = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         PATH &= "\Score"
 
         If IO.File.Exists(PATH) Then

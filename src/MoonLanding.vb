@@ -937,7 +937,7 @@ Partial Class MoonLanding
     Sub LoadSettings()
         'Carica le impostazioni 
         Dim app_path As String
-        Dim Spath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        Dim Spath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         app_path = Spath & "\MRmlSettings"
         STR_License = ""
         Bandiera = 58
@@ -960,7 +960,7 @@ Partial Class MoonLanding
     Sub SaveSettings()
         'Salva le impostazioni 
         Dim app_path As String
-        Dim Spath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        Dim Spath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         app_path = Spath & "\MRmlSettings"
         ' The file is rewritten whole, so every setting must be written here.
         If System.IO.File.Exists(app_path) Then System.IO.File.Delete(app_path)
