@@ -104,6 +104,7 @@ Partial Class MoonLanding
     Sub InitializeSoftware()
         'Function to init other var and settings
         LoadSettings()
+        MRSCores.Load_Score(LSCore)
         Button_Setup()
         Load_All_Textures()
     End Sub
