@@ -113,8 +113,8 @@ Module MRSCores
             If ScoreT < score1 Then ok = True
         Next
 
-        ' Fewer than ten entries means any score is accepted. The entry is appended at the end,
-        ' not in rank order; Save_Score sorts before writing.
+        ' Fewer than ten entries means any score is accepted. The entry is appended, then the
+        ' table is sorted and cut to the ten highest.
         If lx.Items.Count < 10 Then
 
             ok = True             ' if number items <10 Add item
@@ -126,6 +126,10 @@ Module MRSCores
             lxx.SubItems.Add(CStr(level1))
             lxx.SubItems.Add(System.DateTime.Now.ToShortDateString)
             lx.Items.Add(lxx)
+            Sort_Values(lx)
+            While lx.Items.Count > 10
+                lx.Items.RemoveAt(10)
+            End While
         End If
 
     End Sub

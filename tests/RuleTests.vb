@@ -26,9 +26,9 @@ Public Class RuleTests
         MRSCores.ADDCheckScore(50, 2, full)
         Assert.Equal(10, full.Items.Count)
         MRSCores.ADDCheckScore(150, 2, full)
-        Assert.Equal(11, full.Items.Count)
-        Assert.Equal("150", full.Items(10).Text)
-        Assert.Equal("2", full.Items(10).SubItems(1).Text)
+        Assert.Equal(10, full.Items.Count)
+        Assert.Equal("150", full.Items(9).Text)
+        Assert.Equal("2", full.Items(9).SubItems(1).Text)
     End Sub
 
     <Fact>
