@@ -531,11 +531,14 @@ Partial Class MoonLanding
                 End If
 
                 ' Unless both feet rest on ground, the wreck drops 2 px and moves 2 px toward each
-                ' foot that has nothing under it.
+                ' foot that has nothing under it, kept within 0 to 400 so that the sample at
+                ' xLan + 76 stays inside the 480 px bitmap.
                 If PRoblema1 <> 1 Or PRoblema2 <> 1 Then
                     If yLan < 490 Then yLan = yLan + 2
                     If PRoblema1 = 0 Then xLan = xLan - 2
                     If PRoblema2 = 0 Then xLan = xLan + 2
+                    If xLan < 0 Then xLan = 0
+                    If xLan > 400 Then xLan = 400
                 End If
                 ' Perso counts down from 50 to 10 and then stops; each band of 10 frames shows a
                 ' crash frame 6 to 9.
