@@ -805,12 +805,14 @@ Partial Class MoonLanding
                 End If
             Case 3
                 Dim counflag As Integer = 0
+                Dim picked As Boolean = False
                 For xi = 0 To 12
                     For xGrd = 0 To 12
                         ' Each flag cell is hit tested as 32 x 20 px, matching the grid drawn in
-                        ' Render_Menu.
-                        If MR_CheckRect(XO, YO, xGrd * 35 + 20, 200 + xi * 30, xGrd * 35 + 52, 220 + xi * 30) Then
+                        ' Render_Menu; cells past flag 155 hold no flag.
+                        If counflag <= 155 And MR_CheckRect(XO, YO, xGrd * 35 + 20, 200 + xi * 30, xGrd * 35 + 52, 220 + xi * 30) Then
                             Bandiera = counflag
+                            picked = True
                             BandieraX = xGrd * 35 + 20
                             BandieraY = 200 + xi * 30
                             Render_Menu()
@@ -824,14 +826,15 @@ Partial Class MoonLanding
                     Render_Menu()
                     Exit Sub
                 End If
-                ' Previous and next areas step through flags 0 to 155, wrapping at both ends.
-                If MR_CheckRect(XO, YO, 90, 260, 140, 310) Then
+                ' Previous and next areas step through flags 0 to 155, wrapping at both ends; they
+                ' lie over the grid, so a tap that picked a flag does not step.
+                If Not picked And MR_CheckRect(XO, YO, 90, 260, 140, 310) Then
                     Bandiera = Bandiera - 1
                     If Bandiera < 0 Then Bandiera = 155
                     Render_Menu()
                     Exit Sub
                 End If
-                If MR_CheckRect(XO, YO, 340, 260, 390, 310) Then
+                If Not picked And MR_CheckRect(XO, YO, 340, 260, 390, 310) Then
                     Bandiera = Bandiera + 1
                     If Bandiera > 155 Then Bandiera = 0
                     Render_Menu()
