@@ -241,7 +241,7 @@ Partial Class MoonLanding
             ' edge.
             For i = 0 To 480 Step 30
                 xGrd = (20 + Rnd() * 40)
-                g.FillEllipse(New SolidBrush(Color.FromArgb(0, 0, 0)), New Rectangle(i - xGrd, 0, xGrd * 2, xGrd * 2))
+                g.FillEllipse(Brushes.Black, New Rectangle(i - xGrd, 0, xGrd * 2, xGrd * 2))
             Next
             ' A chain of holes every 40 rows, each shifted up to half of par_move_hole left or
             ' right, forms the shaft; with Par_dim_hole 64 the radius is 74 to 84, wider than the
@@ -250,10 +250,11 @@ Partial Class MoonLanding
             For i = 0 To 320 Step 40
                 xGrd = (10 + Par_dim_hole + Rnd() * 10)
                 ix = ix + (Rnd() * par_move_hole - (par_move_hole / 2))
-                g.FillEllipse(New SolidBrush(Color.FromArgb(0, 0, 0)), New Rectangle(ix, i, xGrd * 2, xGrd * 2))
+                g.FillEllipse(Brushes.Black, New Rectangle(ix, i, xGrd * 2, xGrd * 2))
             Next
             'platform
-            g.FillRectangle(New SolidBrush(Color.Gray), 0, 310, 480, 20)
+            g.FillRectangle(Brushes.Gray, 0, 310, 480, 20)
+            g.Dispose()
             Dim imageStream As New MemoryStream()
             Dim transColor As Color = Color.FromArgb(0, 255, 0)
             ' The JPEG copy only feeds the texture; collision keeps using the exact pixels of the
