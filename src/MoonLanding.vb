@@ -40,7 +40,7 @@ Partial Class MoonLanding
     Dim MRSpriteFlag As SpriteFlags
     Dim d3dFont_Med As Microsoft.WindowsMobile.DirectX.Direct3D.Font
     Dim d3dFont_BIG As Microsoft.WindowsMobile.DirectX.Direct3D.Font
-    Dim xLan, yLan, Gravita, lateral, horiz, Perso, vinto, pr1, Petrol As Integer
+    Dim xLan, yLan, Gravita, lateral, thrust, Perso, vinto, decayCounter, Petrol As Integer
     Dim cheese As Boolean
     Dim levelX As Integer
     ''' <summary>
@@ -423,12 +423,12 @@ Partial Class MoonLanding
                     End If
                 ElseIf GameStatus = 2 Then
                     ' Fall per frame is gravity minus thrust, plus ACCEL \ 20, plus a random 0 to
-                    ' 2. Example: Gravita 4, horiz 1, ACCEL 40 gives 3 + 2 + 0..2 px. A negative
+                    ' 2. Example: Gravita 4, thrust 1, ACCEL 40 gives 3 + 2 + 0..2 px. A negative
                     ' difference makes the lander climb.
-                    yLan = yLan + (Gravita - horiz) + Int(ACCEL / 20) + (Rnd() * 2)
+                    yLan = yLan + (Gravita - thrust) + Int(ACCEL / 20) + (Rnd() * 2)
                     ' ACCEL builds up one per frame while thrust is below gravity and drops to
                     ' zero as soon as thrust matches it.
-                    If Gravita - horiz <= 0 Then
+                    If Gravita - thrust <= 0 Then
                         ACCEL = 0
                     Else
                         ACCEL = ACCEL + 1
@@ -444,15 +444,15 @@ Partial Class MoonLanding
 
                     ' Every Parametro_fly frames, thrust drops by 1, costs 2 petrol if some thrust
                     ' is still left, and sideways drift moves 1 toward zero.
-                    pr1 = pr1 + 1
-                    If pr1 = Parametro_fly Then
-                        horiz = horiz - 1
-                        If horiz > 0 Then Petrol = Petrol - 2
-                        pr1 = 0
+                    decayCounter = decayCounter + 1
+                    If decayCounter = Parametro_fly Then
+                        thrust = thrust - 1
+                        If thrust > 0 Then Petrol = Petrol - 2
+                        decayCounter = 0
                         If lateral > 0 Then lateral = lateral - 1
                         If lateral < 0 Then lateral = lateral + 1
                     End If
-                    If horiz <= 0 Then horiz = 0
+                    If thrust <= 0 Then thrust = 0
 
                     If yLan > 265 Then
                         ' Maps the lander's screen y to a row of the terrain bitmap; only rows 1
@@ -476,8 +476,8 @@ Partial Class MoonLanding
                                         ' Landing speed is gravity minus thrust: 2 or less always
                                         ' lands; 3 or 4 lands only while ACCEL is under 10; faster
                                         ' crashes.
-                                        If Gravita - horiz > 2 Then
-                                            If ACCEL < 10 And Gravita - horiz <= 4 Then
+                                        If Gravita - thrust > 2 Then
+                                            If ACCEL < 10 And Gravita - thrust <= 4 Then
                                                 vinto = 50
                                             Else
                                                 Perso = 50
@@ -501,7 +501,7 @@ Partial Class MoonLanding
                 End If
 
                 If lateral = 0 Then
-                    If horiz = 0 Then
+                    If thrust = 0 Then
                         MRSpr.Draw(MRLander, Get_Lander_Sprite(0), Vector3.Empty, New Vector3(xLan, yLan, 0), Color.White.ToArgb)
                     Else
                         ' Flame frame is 3, 4 or 5, since the random 0 to 2 is rounded to an
@@ -688,8 +688,8 @@ Partial Class MoonLanding
         lateral = 0
         Perso = 0
         vinto = 0
-        pr1 = 0
-        horiz = 0
+        decayCounter = 0
+        thrust = 0
         ACCEL = 0
         Petrol = 100
         If Petrol < 30 Then Petrol = 30
@@ -749,8 +749,8 @@ Partial Class MoonLanding
         End If
         ' Thrust costs no petrol here; it is charged as it decays in Render_Game.
         If keyg.KeyData = Keys.Down Then
-            horiz = horiz + 2
-            If horiz > ParMAX Then horiz = ParMAX
+            thrust = thrust + 2
+            If thrust > ParMAX Then thrust = ParMAX
         End If
     End Sub
     Private Sub PGame_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown

@@ -79,9 +79,9 @@ Public MustInherit Class GameTest
         Poke(game, "xLan", x)
         Poke(game, "yLan", y)
         Poke(game, "Gravita", gravity)
-        Poke(game, "horiz", thrust)
+        Poke(game, "thrust", thrust)
         Poke(game, "ACCEL", accel)
-        Poke(game, "pr1", 0)
+        Poke(game, "decayCounter", 0)
     End Sub
 
     Friend Shared Sub RunUntil(ByVal game As MoonLanding, ByVal status As Integer)
