@@ -223,7 +223,7 @@ Partial Class MoonLanding
     End Sub
     Public Function CreateSurface_game() As Boolean
         Try
-            Dim xGrd As Integer
+            Dim radius As Integer
             If (Me.IMG_Surface.Image Is Nothing) Then
                 Me.IMG_Surface.Image = New Bitmap(480, 320)
             End If
@@ -240,17 +240,17 @@ Partial Class MoonLanding
             ' Black circles of radius 20 to 60 centred on row 0 every 30 px carve an uneven top
             ' edge.
             For i = 0 To 480 Step 30
-                xGrd = (20 + Rnd() * 40)
-                g.FillEllipse(Brushes.Black, New Rectangle(i - xGrd, 0, xGrd * 2, xGrd * 2))
+                radius = (20 + Rnd() * 40)
+                g.FillEllipse(Brushes.Black, New Rectangle(i - radius, 0, radius * 2, radius * 2))
             Next
             ' A chain of holes every 40 rows, each shifted up to half of par_move_hole left or
             ' right, forms the shaft; with Par_dim_hole 64 the radius is 74 to 84, wider than the
             ' 64 px lander.
             Dim ix As Integer = (20 + Rnd() * 320)
             For i = 0 To 320 Step 40
-                xGrd = (10 + Par_dim_hole + Rnd() * 10)
+                radius = (10 + Par_dim_hole + Rnd() * 10)
                 ix = ix + (Rnd() * par_move_hole - (par_move_hole / 2))
-                g.FillEllipse(Brushes.Black, New Rectangle(ix, i, xGrd * 2, xGrd * 2))
+                g.FillEllipse(Brushes.Black, New Rectangle(ix, i, radius * 2, radius * 2))
             Next
             'platform
             g.FillRectangle(Brushes.Gray, 0, 310, 480, 20)
@@ -276,7 +276,7 @@ Partial Class MoonLanding
         ' Renders scene.
         Try
             Dim i, xi, xGrd As Integer
-            Dim port As String
+            Dim cellText As String
             MRDevice.BeginScene()
             MRDevice.Clear(Microsoft.WindowsMobile.DirectX.Direct3D.ClearFlags.Target, Color.Black, 1.0F, 0)
             MRsprite.Begin(SpriteFlags.AlphaBlend)
@@ -318,12 +318,12 @@ Partial Class MoonLanding
                     Dim conta_util As Integer = LSCore.Items.Count - 1
                     If conta_util > 9 Then conta_util = 9
                     For i = 0 To conta_util
-                        port = LSCore.Items(i).SubItems(0).Text
-                        d3dFont_Med.DrawText(MRsprite, port, 75, 250 + i * 30, Color.White)
-                        port = LSCore.Items(i).SubItems(1).Text
-                        d3dFont_Med.DrawText(MRsprite, "Lv. :" & port, 200, 250 + i * 30, Color.White)
-                        port = LSCore.Items(i).SubItems(2).Text
-                        d3dFont_Med.DrawText(MRsprite, port, 300, 250 + i * 30, Color.White)
+                        cellText = LSCore.Items(i).SubItems(0).Text
+                        d3dFont_Med.DrawText(MRsprite, cellText, 75, 250 + i * 30, Color.White)
+                        cellText = LSCore.Items(i).SubItems(1).Text
+                        d3dFont_Med.DrawText(MRsprite, "Lv. :" & cellText, 200, 250 + i * 30, Color.White)
+                        cellText = LSCore.Items(i).SubItems(2).Text
+                        d3dFont_Med.DrawText(MRsprite, cellText, 300, 250 + i * 30, Color.White)
                     Next
                     MRsprite.Draw(MRB(5).TextureX, Vector3.Empty, New Vector3(MRB(5).X, MRB(5).y, 0), Color.White.ToArgb)
                 Case 3
@@ -753,7 +753,7 @@ Partial Class MoonLanding
             If thrust > ParMAX Then thrust = ParMAX
         End If
     End Sub
-    Private Sub PGame_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub MoonLanding_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Dim i As Integer
         Dim XO As Integer = CInt(e.X)
         Dim YO As Integer = CInt(e.Y)
