@@ -36,12 +36,10 @@ Module MRSCores
         While Not F.EndOfStream
 
             txl = F.ReadLine
-            Dim cadena As String
             Dim delimitado() As String
-            cadena = txl
             ' Each line needs at least three fields, score|level|date; fewer makes the indexing
             ' below throw.
-            delimitado = cadena.Split("|"c)       ' decode string with delimited
+            delimitado = txl.Split("|"c)       ' decode string with delimited
 
             Dim itx As New ListViewItem(delimitado(0))
             itx.SubItems.Add(delimitado(1))
@@ -103,14 +101,11 @@ Module MRSCores
         Dim lxx As ListViewItem
         Dim ok As Boolean = False
 
-        Dim ScoreT As Integer
-
         ' A new score qualifies if it beats any existing entry.
         For Each lxx In lx.Items
 
             ' Column 0 must parse as an integer, or CInt throws.
-            ScoreT = CInt(lxx.Text)
-            If ScoreT < score1 Then ok = True
+            If CInt(lxx.Text) < score1 Then ok = True
         Next
 
         ' Fewer than ten entries means any score is accepted. The entry is appended, then the

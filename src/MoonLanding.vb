@@ -643,7 +643,7 @@ Partial Class MoonLanding
         ' Frames lie in a grid 4 across of 64 px cells. Example: frame 13 gives column 1, row 3,
         ' origin (64, 192).
         Dim yq As Integer = Int(num1 / 4)
-        Dim xq As Integer = Int(num1 Mod 4)
+        Dim xq As Integer = num1 Mod 4
         Return New Rectangle(xq * SprW, yq * SprW, SprW, SprH)
     End Function
     Sub Draw_Flag(ByVal Sprx As Sprite, ByVal x1 As Integer, ByVal y1 As Integer, ByVal flagnum As Integer)
@@ -755,8 +755,8 @@ Partial Class MoonLanding
     End Sub
     Private Sub MoonLanding_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Dim i As Integer
-        Dim XO As Integer = CInt(e.X)
-        Dim YO As Integer = CInt(e.Y)
+        Dim XO As Integer = e.X
+        Dim YO As Integer = e.Y
         Render_Menu()
         If MainScreen = 0 Or MainScreen = 1 Then
             For i = 0 To 4
@@ -958,7 +958,7 @@ Partial Class MoonLanding
         ' Each line is "key|value"; only License and Flag are read, later lines win.
         Do While Not objReader.EndOfStream
             INRIGA = objReader.ReadLine()
-            Dim DATAROW As String() = INRIGA.Split(CChar("|"))
+            Dim DATAROW As String() = INRIGA.Split("|"c)
             If DATAROW(0) = "License" Then STR_License = DATAROW(1)
             If DATAROW(0) = "Flag" Then Bandiera = CInt(DATAROW(1))
 
