@@ -109,8 +109,8 @@ Partial Class MoonLanding
         Load_All_Textures()
     End Sub
     Sub Load_All_Textures()
-        MRBackMenu = MRLib.Load_Texture_Stream(MRDevice, My.Resources.Menu_Back, 480, 640, System.Drawing.Imaging.ImageFormat.Jpeg)
-        MRBackGame = MRLib.Load_Texture_Stream(MRDevice, My.Resources.back_moon, 480, 640, System.Drawing.Imaging.ImageFormat.Jpeg)
+        MRBackMenu = MRLib.Load_Texture_Stream(MRDevice, My.Resources.Menu_Back, DimW, DimH, System.Drawing.Imaging.ImageFormat.Jpeg)
+        MRBackGame = MRLib.Load_Texture_Stream(MRDevice, My.Resources.back_moon, DimW, DimH, System.Drawing.Imaging.ImageFormat.Jpeg)
         MRFlags = MRLib.Load_Texture_Stream(MRDevice, My.Resources.flags, 384, 222, System.Drawing.Imaging.ImageFormat.Gif)
         ButEmpty = MRLib.Load_Texture_Stream(MRDevice, My.Resources.Button_empty, 56, 55, System.Drawing.Imaging.ImageFormat.Gif)
         ButCanc = MRLib.Load_Texture_Stream(MRDevice, My.Resources.Button_canc, 56, 55, System.Drawing.Imaging.ImageFormat.Gif)
@@ -225,7 +225,7 @@ Partial Class MoonLanding
         Try
             Dim radius As Integer
             If (Me.IMG_Surface.Image Is Nothing) Then
-                Me.IMG_Surface.Image = New Bitmap(480, 320)
+                Me.IMG_Surface.Image = New Bitmap(DimW, 320)
             End If
             Dim g As Graphics = Graphics.FromImage(Me.IMG_Surface.Image)
             If cheese = False Then
@@ -239,7 +239,7 @@ Partial Class MoonLanding
             Dim i As Integer
             ' Black circles of radius 20 to 60 centred on row 0 every 30 px carve an uneven top
             ' edge.
-            For i = 0 To 480 Step 30
+            For i = 0 To DimW Step 30
                 radius = (20 + Rnd() * 40)
                 g.FillEllipse(Brushes.Black, New Rectangle(i - radius, 0, radius * 2, radius * 2))
             Next
@@ -253,7 +253,7 @@ Partial Class MoonLanding
                 g.FillEllipse(Brushes.Black, New Rectangle(ix, i, radius * 2, radius * 2))
             Next
             'platform
-            g.FillRectangle(Brushes.Gray, 0, 310, 480, 20)
+            g.FillRectangle(Brushes.Gray, 0, 310, DimW, 20)
             g.Dispose()
             Dim imageStream As New MemoryStream()
             Dim transColor As Color = Color.FromArgb(0, 255, 0)
@@ -264,7 +264,7 @@ Partial Class MoonLanding
             If Not MRBackGame Is Nothing Then MRBackGame.Dispose()
             MRBackGame = Nothing
             ' Pixels exactly equal to transColor become transparent in the texture.
-            MRBackGame = Microsoft.WindowsMobile.DirectX.Direct3D.TextureLoader.FromStream(MRDevice, imageStream, CType(imageStream.Length, Integer), 480, 640, 0, Microsoft.WindowsMobile.DirectX.Direct3D.Usage.None, Microsoft.WindowsMobile.DirectX.Direct3D.Format.Unknown, Microsoft.WindowsMobile.DirectX.Direct3D.Pool.Managed, Microsoft.WindowsMobile.DirectX.Direct3D.Filter.None, Microsoft.WindowsMobile.DirectX.Direct3D.Filter.None, transColor.ToArgb)
+            MRBackGame = Microsoft.WindowsMobile.DirectX.Direct3D.TextureLoader.FromStream(MRDevice, imageStream, CType(imageStream.Length, Integer), DimW, DimH, 0, Microsoft.WindowsMobile.DirectX.Direct3D.Usage.None, Microsoft.WindowsMobile.DirectX.Direct3D.Format.Unknown, Microsoft.WindowsMobile.DirectX.Direct3D.Pool.Managed, Microsoft.WindowsMobile.DirectX.Direct3D.Filter.None, Microsoft.WindowsMobile.DirectX.Direct3D.Filter.None, transColor.ToArgb)
             imageStream = Nothing
         Catch ex As Exception
             Return False
@@ -292,9 +292,9 @@ Partial Class MoonLanding
                 Next
                 If (ck1() = False) Then
                     If Check_shareware() > 0 Then
-                        d3dFont_Med.DrawText(MRsprite, "Shareware (" & Check_shareware() & " days left!)", New Rectangle(0, 100, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_Med.DrawText(MRsprite, "Shareware (" & Check_shareware() & " days left!)", New Rectangle(0, 100, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                     ElseIf Check_shareware() = 0 Then
-                        d3dFont_Med.DrawText(MRsprite, "Shareware version expired!!!", New Rectangle(0, 100, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_Med.DrawText(MRsprite, "Shareware version expired!!!", New Rectangle(0, 100, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                     End If
                 End If
 
@@ -312,7 +312,7 @@ Partial Class MoonLanding
 
             Select Case MainScreen
                 Case 2
-                    d3dFont_Med.DrawText(MRsprite, "SCORES", New Rectangle(0, 150, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                    d3dFont_Med.DrawText(MRsprite, "SCORES", New Rectangle(0, 150, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                     ' The hidden ListView holds the scores; at most the first 10 rows are shown,
                     ' columns 0, 1 and 2 at x 75, 200 and 300.
                     Dim conta_util As Integer = LSCore.Items.Count - 1
@@ -327,7 +327,7 @@ Partial Class MoonLanding
                     Next
                     MRsprite.Draw(MRB(5).TextureX, Vector3.Empty, New Vector3(MRB(5).X, MRB(5).y, 0), Color.White.ToArgb)
                 Case 3
-                    d3dFont_Med.DrawText(MRsprite, "Select your country ", New Rectangle(0, 150, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                    d3dFont_Med.DrawText(MRsprite, "Select your country ", New Rectangle(0, 150, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                     i = 0
                     ' A 13 by 13 grid of flags, 35 px apart across and 30 px down; the selected
                     ' flag is left out of the grid and drawn apart.
@@ -345,8 +345,8 @@ Partial Class MoonLanding
                     Draw_Flag(MRsprite, BandieraX, BandieraY, Bandiera)
                     MRsprite.Draw(MRB(5).TextureX, Vector3.Empty, New Vector3(MRB(5).X, MRB(5).y, 0), Color.White.ToArgb)
                 Case 4
-                    d3dFont_BIG.DrawText(MRsprite, "License", New Rectangle(0, 150, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
-                    d3dFont_BIG.DrawText(MRsprite, STR_License, New Rectangle(0, 190, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                    d3dFont_BIG.DrawText(MRsprite, "License", New Rectangle(0, 150, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                    d3dFont_BIG.DrawText(MRsprite, STR_License, New Rectangle(0, 190, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
 
                     Dim letter As String
                     Dim ix As Integer = 0
@@ -411,8 +411,8 @@ Partial Class MoonLanding
                     If GameStatus_counter < 20 And (GameStatus_counter Mod 2) = 0 Then ShowText = True
                     If ShowText = True Then
 
-                        d3dFont_BIG.DrawText(MRSpr, "Preparing for landing ", New Rectangle(0, 250, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
-                        d3dFont_BIG.DrawText(MRSpr, "Level " & levelX, New Rectangle(0, 350, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_BIG.DrawText(MRSpr, "Preparing for landing ", New Rectangle(0, 250, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_BIG.DrawText(MRSpr, "Level " & levelX, New Rectangle(0, 350, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
 
                     End If
                     GameStatus_counter = GameStatus_counter - 1
@@ -463,7 +463,7 @@ Partial Class MoonLanding
                                 Dim COL_1, COL_2 As Color
                                 ' Samples under the left foot (x + 4) and the right foot (x + 64).
                                 COL_1 = im1.GetPixel(xLan + 4, yGrd)
-                                COL_2 = im1.GetPixel(xLan + 64, yGrd)
+                                COL_2 = im1.GetPixel(xLan + SprW, yGrd)
                                 Dim PRoblema As Boolean = False
                                 ' A pixel is ground only when R, G and B are all above zero; black
                                 ' and any colour with a zero channel count as empty.
@@ -562,8 +562,8 @@ Partial Class MoonLanding
                     If GameStatus = 2 Then lives = lives - 1
                     If lives > 0 Then
                         GameStatus = 3
-                        d3dFont_BIG.DrawText(MRSpr, "Life Lost...", New Rectangle(0, 250, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
-                        d3dFont_Med.DrawText(MRSpr, "Press a button to continue...", New Rectangle(0, 350, 480, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_BIG.DrawText(MRSpr, "Life Lost...", New Rectangle(0, 250, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_Med.DrawText(MRSpr, "Press a button to continue...", New Rectangle(0, 350, DimW, 60), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                     Else
                         GameStatus = 4
                         ' Perso stays at 9 after this, so the score is added and saved only once
@@ -575,7 +575,7 @@ Partial Class MoonLanding
                             MRSCores.Save_Score(LSCore)
                             Perso = Perso - 1
                         End If
-                        d3dFont_BIG.DrawText(MRSpr, "GAME OVER", New Rectangle(0, 300, 480, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                        d3dFont_BIG.DrawText(MRSpr, "GAME OVER", New Rectangle(0, 300, DimW, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                         Timer1.Enabled = False
 
                     End If
@@ -623,20 +623,20 @@ Partial Class MoonLanding
                 End If
                 ' Status 5 waits for a key or tap to start the next level.
                 GameStatus = 5
-                d3dFont_BIG.DrawText(MRSpr, "Good Landing", New Rectangle(0, 280, 480, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                d3dFont_BIG.DrawText(MRSpr, "Good Landing", New Rectangle(0, 280, DimW, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                 Draw_Flag(MRSpr, xLan + 62, yLan + 5, Bandiera)
                 If Winpoint > 0 Then
-                    d3dFont_BIG.DrawText(MRSpr, "You win +" & Winpoint, New Rectangle(0, 340, 480, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
-                    If Winpoint > 1500 Then d3dFont_BIG.DrawText(MRSpr, "You win 1 life", New Rectangle(0, 390, 480, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                    d3dFont_BIG.DrawText(MRSpr, "You win +" & Winpoint, New Rectangle(0, 340, DimW, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
+                    If Winpoint > 1500 Then d3dFont_BIG.DrawText(MRSpr, "You win 1 life", New Rectangle(0, 390, DimW, 80), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Center, Color.White)
                 End If
                 Timer1.Enabled = False
 
             End If
         End If
 
-        d3dFont_Med.DrawText(MRSpr, "Petrol:" & Petrol, New Rectangle(0, 0, 480, 40), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Left, Color.White)
+        d3dFont_Med.DrawText(MRSpr, "Petrol:" & Petrol, New Rectangle(0, 0, DimW, 40), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Left, Color.White)
         d3dFont_Med.DrawText(MRSpr, "Time:" & DateDiff(DateInterval.Second, time1, time2), New Rectangle(200, 0, 480, 40), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Left, Color.White)
-        d3dFont_Med.DrawText(MRSpr, "Score:" & Punti, New Rectangle(0, 30, 480, 40), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Left, Color.White)
+        d3dFont_Med.DrawText(MRSpr, "Score:" & Punti, New Rectangle(0, 30, DimW, 40), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Left, Color.White)
         d3dFont_Med.DrawText(MRSpr, "Lives:" & lives, New Rectangle(200, 30, 480, 40), Microsoft.WindowsMobile.DirectX.Direct3D.DrawTextFormat.Left, Color.White)
     End Sub
     Function Get_Lander_Sprite(ByVal num1 As Integer) As Rectangle
@@ -644,7 +644,7 @@ Partial Class MoonLanding
         ' origin (64, 192).
         Dim yq As Integer = Int(num1 / 4)
         Dim xq As Integer = num1 Mod 4
-        Return New Rectangle(xq * SprW, yq * SprW, SprW, SprH)
+        Return New Rectangle(xq * SprW, yq * SprH, SprW, SprH)
     End Function
     Sub Draw_Flag(ByVal Sprx As Sprite, ByVal x1 As Integer, ByVal y1 As Integer, ByVal flagnum As Integer)
         Dim ImgRect As Rectangle
