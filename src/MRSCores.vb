@@ -11,7 +11,7 @@ Module MRSCores
     ''' <summary>
     ''' Load Score file
     ''' **************************************************************
-    '''               Load Score /Complete 
+    '''               Load Score
     ''' </summary>
     ' ----------------------------------------------------------------------------
     Function Load_Score(ByRef lx As ListView) As Boolean
